@@ -9,8 +9,8 @@ Imports System.IO
 
 Public Class Form1
 
-    Shared server As String = "audiostream.example"
-    Shared server2 As String = "https://repeaterinfo.example/viewer/"
+    Shared server As String = ConfigurationManager.AppSettings("StatusServer")
+    Shared server2 As String = ConfigurationManager.AppSettings("RepeaterInfoUrl")
 
 #Region "Variables"
 
@@ -178,18 +178,21 @@ Public Class Form1
     End Sub
 
     Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
+        strMapURL = Replace(strMapURL, "maptype=" & strMapType, "maptype=roadmap")
         strMapType = "roadmap"
         strMAPURLold = ""
         tt3 = True
     End Sub
 
     Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton2.CheckedChanged
+        strMapURL = Replace(strMapURL, "maptype=" & strMapType, "maptype=terrain")
         strMapType = "terrain"
         strMAPURLold = ""
         tt3 = True
     End Sub
 
     Private Sub RadioButton4_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton4.CheckedChanged
+        strMapURL = Replace(strMapURL, "maptype=" & strMapType, "maptype=hybrid")
         strMapType = "hybrid"
         strMAPURLold = ""
         tt3 = True
@@ -210,6 +213,7 @@ Public Class Form1
             changes = System.Text.Encoding.Default.GetString(RX_data)
 
             If ConnectToServer = True Then
+                Me.Invoke(New MethodInvoker(Sub()
                 If Strings.Left(changes, 1) = "U" Then
 
                     If Len(changes) = 577 Then
@@ -276,6 +280,7 @@ Public Class Form1
                         End If
                     End If
                 End If
+                End Sub))
             Else
                 Thread.Sleep(500)
             End If
@@ -306,7 +311,7 @@ Public Class Form1
 
 
     Private Sub emptyMap(objMapType As Object)
-        Dim strMapURL As String = "http://maps.google.com/maps/api/staticmap?center=Meppel,NL&zoom=8&scale=2&size=640x640&maptype=" & objMapType & "&format=png&key=" & GoogleAPI
+        Dim strMapURL As String = ConfigurationManager.AppSettings("StaticMapUrl") & "?center=Meppel,NL&zoom=8&scale=2&size=640x640&maptype=" & objMapType & "&format=png&key=" & GoogleAPI
 
         Try
             objImg = New Bitmap(New MemoryStream(New System.Net.WebClient().DownloadData(strMapURL)))
@@ -419,7 +424,7 @@ Public Class Form1
             'New Url style, same URL with multipath extention with repeater GPS coordinates Let's start
             Dim strURL As String
             Dim y As Integer
-            strURL = "https://maps.googleapis.com/maps/api/staticmap?center=Meppel,NL&zoom=8&scale=2&size=640x640&maptype=" & strMapType & "&format=png&key=" & GoogleAPI2
+            strURL = ConfigurationManager.AppSettings("StaticMapUrl") & "?center=Meppel,NL&zoom=8&scale=2&size=640x640&maptype=" & strMapType & "&format=png&key=" & GoogleAPI2
             Dim objStringBuilder As New System.Text.StringBuilder()
             objStringBuilder.Append(strURL)
 
