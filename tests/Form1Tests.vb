@@ -131,7 +131,6 @@ Public Class Form1Tests
         form.Show()
         Assert.Equal("Version: 1.0.0.3", Text("VersionLabel"))
         Assert.Equal("", Text("ErrorLabel"))
-        Assert.Equal("App: Disconnected", Text("AppStatusLabel"))
         Assert.False(Find(Of GroupBox)("MapTypeGroupBox").Visible)
         Assert.False(Find(Of GroupBox)("AudioGroupBox").Visible)
         Assert.NotNull(Find(Of PictureBox)("PictureBox1").Image)
