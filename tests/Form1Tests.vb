@@ -61,7 +61,9 @@ Public Class Form1Tests
             Application.DoEvents()
             Thread.Sleep(10)
         Loop
-        Assert.True(condition(), "timed out; the stand-in said:" & vbLf & String.Join(vbLf, said))
+        SyncLock said
+            Assert.True(condition(), "timed out; the stand-in said:" & vbLf & String.Join(vbLf, said))
+        End SyncLock
     End Sub
 
     Function Find(Of T As Control)(ByVal name As String) As T
