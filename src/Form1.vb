@@ -17,7 +17,7 @@ Public Class Form1
     Shared receivePoint As IPEndPoint
     Shared client As UdpClient
 
-    Dim Mp3Url As String = "http://" & server & ":9744/broadwave.mp3?src=1&amp;kbps=32"
+    Dim Mp3Url As String = "http://" & server & ":9744/broadwave.mp3?src=1&kbps=32"
 
     Dim RepStatus(23) As Integer  '00=0  01=1  10=2  11=3
     Dim repNames(23) As String
@@ -205,10 +205,15 @@ Public Class Form1
         Dim changes As String
         Dim sC As Int32
         Dim changes32 As Long
-        Dim RX_data As Byte()
+        Dim RX_data As Byte() = {}
 
         Do
-            RX_data = client.Receive(receivePoint)
+            Try
+                RX_data = client.Receive(receivePoint)
+            Catch ex As SocketException
+                Me.Invoke(New MethodInvoker(Sub() ErrorLabel.Text = "Error: Solbeto server not available"))
+                Continue Do
+            End Try
 
             changes = System.Text.Encoding.Default.GetString(RX_data)
 
@@ -270,9 +275,9 @@ Public Class Form1
 
                         Else
                             NewPort = Val(changes)
-                            client.Close()
 
                             If NewPort > 5949 And NewPort < 6000 Then
+                                client.Close()
                                 client = New UdpClient(NewPort)
                                 client.Connect(server, NewPort)
                             End If
@@ -442,15 +447,19 @@ Public Class Form1
 
                 'Only grab HTTPS map from Google If one input is RX Active (green) -directly or by TT3-
                 If InStr(strMapURL, "0x00ff00") <> 0 Then
-                    objImg = New Bitmap(New MemoryStream(New System.Net.WebClient().DownloadData(strMapURL)))
-                    U = U + 1
-                    GoogleApiCounter.Text = "GoogleApiCounter: " & U
-                    Console.WriteLine(strMapURL)
-                    'Only plot Map once connected to server ==>> Otherwise a map may be shown blacked when a "Disconnect > Connect"
-                    If ConnectToServer = True Then
-                        PictureBox1.Image = objImg
-                    End If
-                    strMAPURLold = strMapURL
+                    Try
+                        objImg = New Bitmap(New MemoryStream(New System.Net.WebClient().DownloadData(strMapURL)))
+                        U = U + 1
+                        GoogleApiCounter.Text = "GoogleApiCounter: " & U
+                        Console.WriteLine(strMapURL)
+                        'Only plot Map once connected to server ==>> Otherwise a map may be shown blacked when a "Disconnect > Connect"
+                        If ConnectToServer = True Then
+                            PictureBox1.Image = objImg
+                        End If
+                        strMAPURLold = strMapURL
+                    Catch
+                        ErrorLabel.Text = "Error: Google API not available"
+                    End Try
                 Else
                     'If no input is RX Active (green) -not directly, not by TT3- ignore URL
                     tt3 = True
@@ -515,15 +524,19 @@ Public Class Form1
         If tt3 = True Then
             If strMapURL <> strMAPURLold Then
                 AppStatusLabel.Text = "App: Plotting map"
-                objImg = New Bitmap(New MemoryStream(New System.Net.WebClient().DownloadData(strMapURL)))
+                Try
+                    objImg = New Bitmap(New MemoryStream(New System.Net.WebClient().DownloadData(strMapURL)))
 
-                'Only plot Map once connected to server ==>> Otherwise a map may be shown blacked when a "Disconnect > Connect"
-                If ConnectToServer = True Then
-                    PictureBox1.Image = objImg
-                End If
-                strMAPURLold = strMapURL
-                U = U + 1
-                GoogleApiCounter.Text = "GoogleApiCounter: " & U
+                    'Only plot Map once connected to server ==>> Otherwise a map may be shown blacked when a "Disconnect > Connect"
+                    If ConnectToServer = True Then
+                        PictureBox1.Image = objImg
+                    End If
+                    strMAPURLold = strMapURL
+                    U = U + 1
+                    GoogleApiCounter.Text = "GoogleApiCounter: " & U
+                Catch
+                    ErrorLabel.Text = "Error: Google API not available"
+                End Try
             End If
         End If
         tt3 = False

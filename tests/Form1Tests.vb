@@ -147,7 +147,7 @@ Public Class Form1Tests
         Assert.Equal("Disconnect", Text("Button1"))
         Assert.True(Find(Of GroupBox)("MapTypeGroupBox").Visible)
         Assert.True(Find(Of GroupBox)("AudioGroupBox").Visible)
-        Dim stream As String = "http://" & ConfigurationManager.AppSettings("StatusServer") & ":9744/broadwave.mp3?src=1&amp;kbps=32"
+        Dim stream As String = "http://" & ConfigurationManager.AppSettings("StatusServer") & ":9744/broadwave.mp3?src=1&kbps=32"
         Assert.Equal(stream, Find(Of AxWMPLib.AxWindowsMediaPlayer)("AxWindowsMediaPlayer1").URL)
         WaitFor(Function() StandInSaid("HTTP GET /broadwave.mp3"))
         Assert.Equal("", Text("ErrorLabel"))
@@ -183,16 +183,27 @@ Public Class Form1Tests
         Assert.Equal("App: QSO in progress", Text("AppStatusLabel"))
         Assert.Equal("Audio delay: >10s", Text("AudioDelayLabel"))
         WaitFor(Function() Text("LastinUseLabel") = "Last in use: Noordhaar")
+
+        'The map API down: its error shows, from the map timer and from the packet of a new QSO
+        Say("map off")
+        Say("13 0")
+        WaitFor(Function() Text("ErrorLabel") = "Error: Google API not available")
+        Find(Of Label)("ErrorLabel").Text = ""
+        Say("14 2")
+        WaitFor(Function() Text("ErrorLabel") = "Error: Google API not available")
     End Sub
 
     <Fact>
     Public Sub PortPacketMovesTheProgramToTheNewPort()
         StartStandIn()
         Connect()
-        Say("port 5950")
-        WaitFor(Function() StandInSaid("UDP 5950 from 127.0.0.1:5950: AA", 2))
+        Say("port 6001")
         Say("3 1")
         WaitForMap("color:green|label:D")
+        Say("port 5950")
+        WaitFor(Function() StandInSaid("UDP 5950 from 127.0.0.1:5950: AA", 2))
+        Say("4 1")
+        WaitForMap("color:green|label:E")
     End Sub
 
     <Fact>
@@ -274,9 +285,14 @@ Public Class Form1Tests
             form.Show()
             Dim box As String = MessageBoxText(Sub() Find(Of Button)("Button1").PerformClick())
             Assert.Equal("Error: Solbeto server not available", Text("ErrorLabel"))
-            Assert.Matches("^Media error [0-9A-F]+ in http://nohost.invalid:9744/broadwave.mp3\?src=1&amp;kbps=32$", box)
+            Assert.Matches("^Media error [0-9A-F]+ in http://nohost.invalid:9744/broadwave.mp3\?src=1&kbps=32$", box)
             Find(Of Button)("Button1").PerformClick()
             Assert.Equal("Error: Google API not available", Text("ErrorLabel"))
+
+            'The status server's host up, nothing on its port
+            SetShared("server", ConfigurationManager.AppSettings("StatusServer"))
+            MessageBoxText(Sub() Find(Of Button)("Button1").PerformClick())
+            WaitFor(Function() Text("ErrorLabel") = "Error: Solbeto server not available")
         Finally
             SetShared("server", ConfigurationManager.AppSettings("StatusServer"))
         End Try

@@ -2,7 +2,8 @@
 ' (UDP port 5902, the port it moves the program to, and the audio stream on HTTP port 9744), the
 ' repeater-info site (repeaters.asp, gps.asp) and the static-map API (a PNG with a coloured marker per repeater).
 ' It listens on 127.0.0.2, takes 24 made-up repeaters from repeaters.txt and the states from lines typed
-' on its standard input: "<repeater 0-23> <state 0-4>" or "port <5950-5999>". It prints what it receives.
+' on its standard input: "<repeater 0-23> <state 0-4>", "port <n>" (it moves along within 5950-5999, where the
+' program moves) or "map off"/"map on" (the map API answers 503 while off). It prints what it receives.
 Imports System.Collections.Specialized
 Imports System.Drawing
 Imports System.Drawing.Imaging
@@ -22,6 +23,7 @@ Module StandInServer
     Dim sockets As New Dictionary(Of Integer, UdpClient)
     Dim program As IPEndPoint          'where the program's last 0xAA came from
     Dim programSocket As UdpClient     'and the socket it came in on
+    Dim mapOff As Boolean
 
     Sub Main()
         Dim lines As String() = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "repeaters.txt"))
@@ -35,7 +37,7 @@ Module StandInServer
         http.Prefixes.Add("http://" & Host & ":9744/")
         http.Start()
         StartThread(Sub() ServeHttp(http))
-        Console.WriteLine("Stand-in servers on " & Host & ": UDP 5902, HTTP 9744. Type ""<repeater 0-23> <state 0-4>"" or ""port <5950-5999>"".")
+        Console.WriteLine("Stand-in servers on " & Host & ": UDP 5902, HTTP 9744. Type ""<repeater 0-23> <state 0-4>"", ""port <n>"" or ""map off|on"".")
 
         Dim line As String = Console.ReadLine()
         Do While line IsNot Nothing
@@ -54,10 +56,13 @@ Module StandInServer
 
     Sub Command(ByVal words As String())
         Dim repeater, value As Integer
-        If words.Length <> 2 OrElse Not Integer.TryParse(words(1), value) Then
-            Console.WriteLine("? Type ""<repeater 0-23> <state 0-4>"" or ""port <5950-5999>"".")
-        ElseIf words(0) = "port" AndAlso value >= 5950 AndAlso value <= 5999 Then
+        If words.Length = 2 AndAlso words(0) = "map" Then
+            mapOff = (words(1) = "off")
+        ElseIf words.Length <> 2 OrElse Not Integer.TryParse(words(1), value) Then
+            Console.WriteLine("? Type ""<repeater 0-23> <state 0-4>"", ""port <n>"" or ""map off|on"".")
+        ElseIf words(0) = "port" Then
             Send(Encoding.ASCII.GetBytes(CStr(value)))
+            If value < 5950 OrElse value > 5999 Then Return
             Listen(value)
             If program IsNot Nothing Then program = New IPEndPoint(program.Address, value)
             programSocket = sockets(value)
@@ -65,7 +70,7 @@ Module StandInServer
             states(repeater) = value
             Send(GroupPacket(repeater \ 8))
         Else
-            Console.WriteLine("? Repeaters are 0-23, states 0-4, ports 5950-5999.")
+            Console.WriteLine("? Repeaters are 0-23, states 0-4.")
         End If
     End Sub
 
@@ -140,8 +145,13 @@ Module StandInServer
                 Case "/viewer/gps.asp"
                     body = Encoding.ASCII.GetBytes(String.Join(";", positions))
                 Case "/staticmap"
-                    body = Map(request.QueryString)
-                    context.Response.ContentType = "image/png"
+                    If mapOff Then
+                        body = New Byte() {}
+                        context.Response.StatusCode = 503
+                    Else
+                        body = Map(request.QueryString)
+                        context.Response.ContentType = "image/png"
+                    End If
                 Case "/broadwave.mp3"
                     body = New Byte(4095) {}
                     context.Response.ContentType = "audio/mpeg"
