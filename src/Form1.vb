@@ -295,7 +295,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles AATimer.Tick
+    Private Sub AATimer_Tick(sender As Object, e As EventArgs) Handles AATimer.Tick
         Dim x As Integer
 
         If NewPort > 5949 And NewPort < 6000 Then
@@ -514,12 +514,12 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles StatusUpdateTimer.Tick
+    Private Sub StatusUpdateTimer_Tick(sender As Object, e As EventArgs) Handles StatusUpdateTimer.Tick
         LastinUseLabel.Text = "Last in use: " & InUseStatus
         LastRXActiveLabel.Text = "Last RX active: " & RXStatus
     End Sub
 
-    Private Sub Timer3_Tick(sender As Object, e As EventArgs) Handles MapUpdateTimer.Tick
+    Private Sub MapUpdateTimer_Tick(sender As Object, e As EventArgs) Handles MapUpdateTimer.Tick
 
         If tt3 = True Then
             If strMapURL <> strMAPURLold Then
