@@ -39,7 +39,7 @@ Public Class Form1
     Dim btn2Text As String
     Dim readThread As System.Threading.Thread
     Dim Color As Integer
-    Dim U As Integer
+    Dim GoogleApiCalls As Integer
     Dim toolTip1 As New ToolTip()
     Dim toolTip2 As New ToolTip()
     Dim toolTip3 As New ToolTip()
@@ -449,8 +449,8 @@ Public Class Form1
                 If InStr(strMapURL, "0x00ff00") <> 0 Then
                     Try
                         objImg = New Bitmap(New MemoryStream(New System.Net.WebClient().DownloadData(strMapURL)))
-                        U = U + 1
-                        GoogleApiCounter.Text = "GoogleApiCounter: " & U
+                        GoogleApiCalls = GoogleApiCalls + 1
+                        GoogleApiCounter.Text = "GoogleApiCounter: " & GoogleApiCalls
                         Console.WriteLine(strMapURL)
                         'Only plot Map once connected to server ==>> Otherwise a map may be shown blacked when a "Disconnect > Connect"
                         If ConnectToServer = True Then
@@ -532,8 +532,8 @@ Public Class Form1
                         PictureBox1.Image = objImg
                     End If
                     strMAPURLold = strMapURL
-                    U = U + 1
-                    GoogleApiCounter.Text = "GoogleApiCounter: " & U
+                    GoogleApiCalls = GoogleApiCalls + 1
+                    GoogleApiCounter.Text = "GoogleApiCounter: " & GoogleApiCalls
                 Catch
                     ErrorLabel.Text = "Error: Google API not available"
                 End Try
