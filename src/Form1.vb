@@ -10,7 +10,7 @@ Imports System.IO
 Public Class Form1
 
     Shared server As String = ConfigurationManager.AppSettings("StatusServer")
-    Shared server2 As String = ConfigurationManager.AppSettings("RepeaterInfoUrl")
+    Shared repeaterInfoUrl As String = ConfigurationManager.AppSettings("RepeaterInfoUrl")
 
 #Region "Variables"
 
@@ -338,7 +338,7 @@ Public Class Form1
         Try
 
             ErrorLabel.Text = ""
-            str = client.DownloadString(server2 & "repeaters.asp")
+            str = client.DownloadString(repeaterInfoUrl & "repeaters.asp")
             repNames = Split(str, ",")
 
         Catch
@@ -356,7 +356,7 @@ Public Class Form1
         Try
 
             ErrorLabel.Text = ""
-            str = client.DownloadString(server2 & "gps.asp")
+            str = client.DownloadString(repeaterInfoUrl & "gps.asp")
             GPSCoordinates = Split(str, ";")
 
         Catch

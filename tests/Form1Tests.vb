@@ -300,7 +300,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub RepeaterInfoSiteDownShowsItsError()
-        SetShared("server2", ConfigurationManager.AppSettings("RepeaterInfoUrl") & "missing/")
+        SetShared("repeaterInfoUrl", ConfigurationManager.AppSettings("RepeaterInfoUrl") & "missing/")
         Try
             StartStandIn()
             form.Show()
@@ -309,7 +309,7 @@ Public Class Form1Tests
             WaitFor(Function() Text("ErrorLabel") = "Error: GPS data not available")
             Assert.True(StandInSaid("HTTP GET /viewer/missing/repeaters.asp"))
         Finally
-            SetShared("server2", ConfigurationManager.AppSettings("RepeaterInfoUrl"))
+            SetShared("repeaterInfoUrl", ConfigurationManager.AppSettings("RepeaterInfoUrl"))
         End Try
     End Sub
 
