@@ -125,7 +125,7 @@ Public Class Form1
                 ErrorLabel.Text = "Error: Solbeto server not available"
             End Try
 
-            SendBytesU = Encoding.ASCII.GetBytes(CStr(0))
+            SendBytesU = Encoding.ASCII.GetBytes("0")
             SendBytesU(0) = &HAA
 
             Try
@@ -299,7 +299,7 @@ Public Class Form1
         Dim x As Integer
 
         If NewPort > 5949 And NewPort < 6000 Then
-            Dim SendBytesU As Byte() = Encoding.ASCII.GetBytes(CStr(0))
+            Dim SendBytesU As Byte() = Encoding.ASCII.GetBytes("0")
             SendBytesU(0) = &HAA
             client.Send(SendBytesU, SendBytesU.Length)
         End If
